@@ -131,7 +131,7 @@ Namespace FRACOF_DLL
         ReadOnly Property GetVersion() As String
             Get
                 ' Assembly version of this component, as major.minor.build.revision.
-                Return My.Application.Info.Version.ToString
+                Return GetType(FRACOF).Assembly.GetName().Version.ToString
             End Get
         End Property
 
