@@ -1,5 +1,8 @@
 Public Module Program
 
+    ' One table row: time, fire, beam, mesh, slab top and bottom, capacity and utilisation.
+    Const Row As String = "{0,6} {1,6:0} {2,6:0} {3,6:0} {4,6:0} {5,6:0} {6,9:0.00} {7,6:0.00}"
+
     Sub Main(ByVal args() As String)
         Dim f As New FRACOF.FRACOF_DLL.FRACOF
         SetPanel(f)
@@ -20,7 +23,7 @@ Public Module Program
 
         Console.WriteLine("{0,6} {1,6} {2,6} {3,6} {4,6} {5,6} {6,9} {7,6}", "min", "fire", "beam", "mesh", "top", "bottom", "capacity", "uf")
         For i As Integer = 1 To f.time_intervals_count
-            Console.WriteLine("{0,6} {1,6:0} {2,6:0} {3,6:0} {4,6:0} {5,6:0} {6,9:0.00} {7,6:0.00}", f.time_interval(i), f.fire_temps(i), f.beam_temp(i), f.mesh_temp(i), f.slabtop_temp(i), f.slabbot_temp(i), f.total_plate_capacity(i), f.uf(i))
+            Console.WriteLine(Row, f.time_interval(i), f.fire_temps(i), f.beam_temp(i), f.mesh_temp(i), f.slabtop_temp(i), f.slabbot_temp(i), f.total_plate_capacity(i), f.uf(i))
         Next
         Console.WriteLine("Side A: load ratio {0:0.000}, critical {1} C", f.SideALoadRatio, f.SideACriticalTemp)
         Console.WriteLine("Side B: load ratio {0:0.000}, critical {1} C", f.SideBLoadRatio, f.SideBCriticalTemp)
@@ -30,7 +33,7 @@ Public Module Program
         If f.time_intervals_count2 > 0 Then
             Console.WriteLine("Second mesh orientation:")
             For i As Integer = 1 To f.time_intervals_count2
-                Console.WriteLine("{0,6} {1,6:0} {2,6:0} {3,6:0} {4,6:0} {5,6:0} {6,9:0.00} {7,6:0.00}", f.time_interval2(i), f.fire_temps2(i), f.beam_temp2(i), f.mesh_temp2(i), f.slabtop_temp2(i), f.slabbot_temp2(i), f.total_plate_capacity2(i), f.uf2(i))
+                Console.WriteLine(Row, f.time_interval2(i), f.fire_temps2(i), f.beam_temp2(i), f.mesh_temp2(i), f.slabtop_temp2(i), f.slabbot_temp2(i), f.total_plate_capacity2(i), f.uf2(i))
             Next
             Console.WriteLine("Sides A to D: load ratios {0:0.000} {1:0.000} {2:0.000} {3:0.000}, critical {4} {5} {6} {7} C", f.SideALoadRatio2, f.SideBLoadRatio2, f.SideCLoadRatio2, f.SideDLoadRatio2, f.SideACriticalTemp2, f.SideBCriticalTemp2, f.SideCCriticalTemp2, f.SideDCriticalTemp2)
             Console.WriteLine("Mb1 required {0:0.0} kNm, Mb2 required {1:0.0} kNm", f.Mb1_Reqd_2, f.Mb2_Reqd_2)
