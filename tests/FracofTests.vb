@@ -114,11 +114,37 @@ Public Class FracofTests
     End Sub
 
     <Fact>
+    Sub SecondParametricRunOnOneObjectFollowsItsOwnInputs()
+        ' The first run's fire (qf 600, medium) must not carry over: qf 100, fast ends at 33 min.
+        Dim reused = Panel()
+        reused.AnalyseUsingParametricFire()
+        Dim fresh = Panel()
+        For Each f In {reused, fresh}
+            f.qf = 100
+            f.growth_rate = FRACOF_DLL.FRACOF.GROWTH_RATES_ENUM.Fast
+            f.AnalyseUsingParametricFire()
+        Next
+        Assert.Equal(fresh.time_intervals_count, reused.time_intervals_count)
+        Assert.Equal(33.0, reused.time_interval(reused.time_intervals_count))
+        For i As Integer = 1 To fresh.time_intervals_count
+            Assert.Equal(fresh.fire_temps(i), reused.fire_temps(i))
+        Next
+    End Sub
+
+    <Fact>
     Sub ClearEmptiesTheResultsUntilTheNextRun()
-        Dim f = Iso(Panel())
+        Dim f = Panel()
+        ' A heavy mesh makes the concrete's compression the limit.
+        f.mesh_area_max = 785 : f.mesh_area_min = 785
+        Iso(f)
+        Assert.True(f.COMPFAILURE)
         f.Clear()
         Assert.Equal(0, f.time_intervals_count)
         Assert.Equal(0.0, f.SideALoadRatio)
+        For Each moment In {f.Mb1_Reqd_1, f.Mb2_Reqd_1, f.Mb1_Reqd_2, f.Mb2_Reqd_2}
+            Assert.Equal(0.0, moment)
+        Next
+        Assert.False(f.COMPFAILURE)
         Assert.Throws(Of NullReferenceException)(Function() f.time_interval(1))
         Assert.Throws(Of NullReferenceException)(Function() f.fire_temps(1))
         Iso(Panel(f))

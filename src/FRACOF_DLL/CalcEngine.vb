@@ -608,7 +608,7 @@ Public Class CalcEngine
 
     ''' <summary>
     ''' Resets inputs and state to zero, since Nothing on a value type gives 0 or False, and makes a
-    ''' new cgb. Inputs must be set again afterwards. The Static values in ParaFire are not touched.
+    ''' new cgb. Inputs must be set again afterwards.
     ''' </summary>
     Public Sub Clear()
 
@@ -1259,7 +1259,7 @@ Public Class CalcEngine
 
     ''' <summary>
     ''' Parametric fire: the opening factor and the fire load per unit total area feed ParaFire,
-    ''' which reads them only on its first call for this instance.
+    ''' which reads them again at the start of each run.
     ''' </summary>
     Public Sub AnalyseUsingParametricFire()
         Initialize()
@@ -2407,20 +2407,18 @@ Public Class CalcEngine
 
 #Region "OLD PARAFIRE ROUTINE"
     ''' <summary>
-    ''' Parametric fire in kelvin at time t in seconds. The Static values are worked out on the
-    ''' first call only and kept for the life of this instance. Clear and Initialize do not reset
-    ''' them, so opfac, qtd, Bfac and tlim are read once. The first call also overwrites time_limit.
+    ''' Parametric fire in kelvin at time t in seconds. The Static values are worked out from
+    ''' opfac, qtd, Bfac and tlim at time 0, where each run starts, and kept for the rest of the
+    ''' run. That call also overwrites time_limit.
     ''' </summary>
     Sub ParaFire(ByRef t As Object, ByRef fire_temp As Object)
 
         ' fire_no      0 Standard, 1 fire bldg 2, 2 heavy_timber
 
         Static d, e, g, l, n, p, q, r, s As Double
-        Static f As Integer
         Dim t1, t2, t3, tt As Double
 
-        If f = 0 Then
-            f = 1
+        If t = 0 Then
             t1 = 0.0002
             t2 = 0.0001
 

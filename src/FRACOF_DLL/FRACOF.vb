@@ -2491,10 +2491,10 @@ Namespace FRACOF_DLL
             v_Mb1_Reqd_1 = 0
             v_Mb2_Reqd_1 = 0
 
-            ' These two values are taken from the engine after being zeroed, so they hold whatever
-            ' the engine last computed.
-            v_Mb1_Reqd_1 = cl.Mb1_Reqd_1
-            v_Mb2_Reqd_1 = cl.Mb2_Reqd_1
+            ' The second orientation's moments and the compression failure flag are reset too.
+            v_Mb1_Reqd_2 = 0
+            v_Mb2_Reqd_2 = 0
+            v_COMPFAILURE = False
 
             ' After this every output array is Nothing. Any indexed output property then throws
             ' until the next run fills it.
