@@ -59,6 +59,9 @@ Public Class FracofTests
         Assert.Equal(f.SideALoadRatio, f.SideCLoadRatio)
         Assert.Equal(f.SideBCriticalTemp, f.SideDCriticalTemp)
         Assert.True(f.Mb1_Reqd_1 > 0 AndAlso f.Mb2_Reqd_1 > 0)
+        ' Side A's cold plastic moment, its shear connection at half the steel force, is 848.19 kNm
+        ' by hand: the neutral axis cuts the top flange.
+        Assert.Equal(848.19, f.Mb2_Reqd_1 / f.SideALoadRatio, 2)
     End Sub
 
     <Fact>
@@ -212,6 +215,13 @@ Public Class FracofTests
         ' By 15 minutes both lower parts are past 600 degrees and carry nothing.
         Assert.True(f.lofl_temp(4) > 600)
         Assert.True(f.beam_hot_capacity(4) < 0.1 * f.beam_hot_capacity(1))
+        ' A user fire that stays at 400 degrees ends with the file, and the lower tee still carries.
+        Dim path = TempFile("0 20" & vbLf & "600 400" & vbLf & "1800 400")
+        Dim run As New Threading.Thread(Sub() f.AnalyseUDF(path)) With {.IsBackground = True}
+        run.Start()
+        Assert.True(run.Join(60000))
+        Assert.Equal(30.0, f.time_interval(f.time_intervals_count))
+        Assert.True(f.beam_hot_capacity(f.time_intervals_count) > 0.9 * f.beam_hot_capacity(1))
     End Sub
 
     <Fact>

@@ -1413,8 +1413,9 @@ Public Class CalcEngine
 
 
             ' Cellular beam pre-run: heats the beam until both the bottom flange and the lower web
-            ' reach 600 degrees, and keeps that time in t_cb_0 (seconds). The loop ends only on
-            ' that condition or on the instability exception from TF_main. Everything is then
+            ' reach 600 degrees, and keeps that time in t_cb_0 (seconds). The loop ends on that
+            ' condition, at the step where the run itself ends (t_cb_0 then keeps its default,
+            ' beyond the run), or on the instability exception from TF_main. Everything is then
             ' reset and TFIRE_setup is called again, because Htrans puts every cell back to 20
             ' degrees.
             If a_0(5) > 0 Then
@@ -1425,6 +1426,7 @@ Public Class CalcEngine
                         t_cb_0 = tim
                         Exit Do
                     End If
+                    If tim / 60 >= time_limit Then Exit Do
                     dt = dt + 0.002
                     If tim / 60 > time_theta_max Then dt = 0.6
                     tim = tim + dt
@@ -3499,7 +3501,7 @@ Public Class CalcEngine
                 For i = 2 To N
                     cpartial = cpartial + pm(i)
                     If cpartial > temp_sum - 0.0001 Then
-                        pm(i) = Min(pm(i), Min(cpartial - temp_sum, temp_sum - rmax))
+                        pm(i) = pm(i) - (cpartial - temp_sum)
                         ytb = pm(i) / (wm(i) * py(i))
                         ycm(i) = Ym(i) + 0.5 * ytb
                         ybar = Ym(i) + ytb
@@ -3530,9 +3532,9 @@ Public Class CalcEngine
             For i = 1 To N
                 cpartial = cpartial + pm(i)
                 If cpartial > temp_sum - 0.0001 Then
-                    pm(i) = Min(pm(i), cpartial - temp_sum)
+                    pm(i) = pm(i) - (cpartial - temp_sum)
 
-                    ytb = dm(i) - pm(i) / (wm(i) * py(i))
+                    ytb = pm(i) / (wm(i) * py(i))
                     ycm(i) = Ym(i) + 0.5 * ytb
                     ybar = Ym(i) + ytb
                     If ytb < dm(i) - 0.0001 Then
@@ -3756,19 +3758,19 @@ Public Class CalcEngine
                     Else
                         N = 4
                         opmm(2) = 1
-                        pycold(2) = sy(5)
+                        pycold(2) = sy(zz)
                         Theta(2) = Theta_a(zz)
                         opyyy(2) = opyyy(1) + opde(1)
                         opwe(2) = tw(zz)
                         opde(2) = (hcb(zz) - 2 * Tf(zz) - a_0(zz)) / 2
                         opmm(3) = 1
-                        pycold(3) = sy(5)
+                        pycold(3) = sy(zz)
                         Theta(3) = Theta_a(zz)
                         opyyy(3) = opyyy(2) + opde(2) + a_0(zz)
                         opwe(3) = tw(zz)
                         opde(3) = opde(2)
                         opmm(4) = 1
-                        pycold(4) = sy(5)
+                        pycold(4) = sy(zz)
                         Theta(4) = Theta_a(zz)
 
                         opyyy(4) = opyyy(3) + opde(3)
