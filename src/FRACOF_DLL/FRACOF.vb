@@ -211,7 +211,7 @@ Namespace FRACOF_DLL
 
 
         Private v_SideASectionDepth As Double 'This value is repeated as in some cases, the depth of side beam =depth of the corrugated flange +depth of flange of UB/UC
-        'We are only using fourth beam wal_as corrugated beam for though backward compatibility is maintained by using individual beams depth
+        'We are only using fourth beam as corrugated beam for though backward compatibility is maintained by using individual beams depth
         Private v_UnprotectedSectionDepth As Double
         Private v_SideBSectionDepth As Double
         Private v_SideCSectionDepth As Double
@@ -361,10 +361,10 @@ Namespace FRACOF_DLL
 
         Private v_ufmax As Double
         Private v_Mb1_Reqd_1 As Double '- these two values (Mb1,Mb2) defines composite beams capacity requirement according to clause 4.4.4.4
-        '                            '- Mb1(MB2) defines the min. section strength requirement for the minor(major) axis 'b' respectiveiis_e
+        '                            '- Mb1(MB2) defines the min. section strength requirement for the minor(major) axis 'b' respectively
         Private v_Mb2_Reqd_1 As Double
         Private v_Mb1_Reqd_2 As Double '- these two values (Mb1,Mb2) defines composite beams capacity requirement according to clause 4.4.4.4
-        '                            '- Mb1(MB2) defines the min. section strength requirement for the minor(major) axis 'b' respectiveiis_e
+        '                            '- Mb1(MB2) defines the min. section strength requirement for the minor(major) axis 'b' respectively
         Private v_Mb2_Reqd_2 As Double
 
 #End Region
@@ -1455,7 +1455,7 @@ Namespace FRACOF_DLL
                 cl.Tf2(5) = v_UnprotectedTopFlangeThickness
                 cl.tw1(5) = v_UnprotectedBotWebThickness
                 cl.tw2(5) = v_UnprotectedTopWebThickness
-                cl.a_0(5) = v_UnprotectedCellDiameter             'It is diamter of an circle which can be inscribeAS
+                cl.a_0(5) = v_UnprotectedCellDiameter             'It is diameter of a circle which can be inscribed
                 ' This is the total depth of the two parts; h1 = 300 and h2 = 300 give 600.
                 cl.hcb(5) = cl.h1(5) + cl.h2(5)
 
@@ -1524,7 +1524,7 @@ Namespace FRACOF_DLL
                     'End of Calculation of Avf2
 
                     'calculation of avw
-                    If (cl.a_0(i) > 0) Then   'This is because UDFect 'has only one beam
+                    If (cl.a_0(i) > 0) Then   'Only beam 5 can have an opening
                         ' Only beam 5 reaches this branch, so i is 5 here and the index-5 values
                         ' are read directly. hw1 and hw2 run from the centre of the opening to
                         ' each flange inner face: h - tf - a_0 / 2. With h1 = 300, tf1 = 12 and
@@ -1805,7 +1805,7 @@ Namespace FRACOF_DLL
                 cl.Tf2(5) = v_UnprotectedTopFlangeThickness
                 cl.tw1(5) = v_UnprotectedBotWebThickness
                 cl.tw2(5) = v_UnprotectedTopWebThickness
-                cl.a_0(5) = v_UnprotectedCellDiameter             'It is diamter of an circle which can be inscribeAS
+                cl.a_0(5) = v_UnprotectedCellDiameter             'It is diameter of a circle which can be inscribed
                 cl.hcb(5) = cl.h1(5) + cl.h2(5)
 
 
@@ -1858,7 +1858,7 @@ Namespace FRACOF_DLL
                     'End of Calculation of Avf2
 
                     'calculation of avw
-                    If (cl.a_0(i) > 0) Then   'This is because UDFect 'has only one beam
+                    If (cl.a_0(i) > 0) Then   'Only beam 5 can have an opening
                         cl.hw1(i) = cl.h1(5) - cl.tf1(5) - 0.5 * cl.a_0(5) 'distance from neutral axis(which is at mid of a_0) to the inner face of tension flange
                         cl.Avw1(i) = 2000.0# * (cl.hw1(i) + cl.tw1(i)) / (cl.hw1(i) * cl.tw1(i))
                         cl.hw2(i) = cl.h2(5) - cl.Tf2(5) - 0.5 * cl.a_0(5) 'distance from neutral axis(which is at mid of a_0) to the inner face of bottom flange
@@ -2135,7 +2135,7 @@ Namespace FRACOF_DLL
                 cl.Tf2(5) = v_UnprotectedTopFlangeThickness
                 cl.tw1(5) = v_UnprotectedBotWebThickness
                 cl.tw2(5) = v_UnprotectedTopWebThickness
-                cl.a_0(5) = v_UnprotectedCellDiameter             'It is diamter of an circle which can be inscribeAS
+                cl.a_0(5) = v_UnprotectedCellDiameter             'It is diameter of a circle which can be inscribed
                 cl.hcb(5) = cl.h1(5) + cl.h2(5)
 
                 cl.sy(1) = v_SideA_fy
@@ -2185,7 +2185,7 @@ Namespace FRACOF_DLL
                     'End of Calculation of Avf2
 
                     'calculation of avw
-                    If (cl.a_0(i) > 0) Then   'This is because UDFect 'has only one beam
+                    If (cl.a_0(i) > 0) Then   'Only beam 5 can have an opening
                         cl.hw1(i) = cl.h1(5) - cl.tf1(5) - 0.5 * cl.a_0(5) 'distance from neutral axis(which is at mid of a_0) to the inner face of tension flange
                         cl.Avw1(i) = 2000.0# * (cl.hw1(i) + cl.tw1(i)) / (cl.hw1(i) * cl.tw1(i))
                         cl.hw2(i) = cl.h2(5) - cl.Tf2(5) - 0.5 * cl.a_0(5) 'distance from neutral axis(which is at mid of a_0) to the inner face of bottom flange
