@@ -928,7 +928,7 @@ Public Class CalcEngine
         rwread = Nothing
         cwread = Nothing
         btype = Nothing
-        fire_type = CStr(0)
+        fire_type = "0"
         slope_fac = Nothing
         sht = Nothing
         ufmax = Nothing

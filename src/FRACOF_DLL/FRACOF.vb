@@ -1438,11 +1438,11 @@ Namespace FRACOF_DLL
                 ' The depth passed to the engine is the clear web depth between flanges: overall
                 ' depth minus two flange thicknesses. For example, 450 - 2 x 15 = 420. The overall
                 ' depth itself is not passed.
-                cl.d_w(1) = CDbl(v_SideASectionDepth - 2 * v_SideAFlangeThickness)
-                cl.d_w(2) = CDbl(v_SideBSectionDepth - 2 * v_SideBFlangeThickness)
-                cl.d_w(3) = CDbl(v_SideCSectionDepth - 2 * v_SideCFlangeThickness)
-                cl.d_w(4) = CDbl(v_SideDSectionDepth - 2 * v_SideDFlangeThickness)
-                cl.d_w(5) = CDbl(v_UnprotectedSectionDepth - 2 * v_UnprotectedFlangeThickness)
+                cl.d_w(1) = v_SideASectionDepth - 2 * v_SideAFlangeThickness
+                cl.d_w(2) = v_SideBSectionDepth - 2 * v_SideBFlangeThickness
+                cl.d_w(3) = v_SideCSectionDepth - 2 * v_SideCFlangeThickness
+                cl.d_w(4) = v_SideDSectionDepth - 2 * v_SideDFlangeThickness
+                cl.d_w(5) = v_UnprotectedSectionDepth - 2 * v_UnprotectedFlangeThickness
 
                 ' The two-part dimensions (bottom part h1, bf1, tf1, tw1 and top part h2, bf2,
                 ' Tf2, tw2) are taken only for beam 5. The loop below zeroes them for beams 1 to
@@ -1791,11 +1791,11 @@ Namespace FRACOF_DLL
                 cl.Tf(3) = v_SideCFlangeThickness
                 cl.Tf(4) = v_SideDFlangeThickness
                 cl.Tf(5) = v_UnprotectedFlangeThickness
-                cl.d_w(1) = CDbl(v_SideASectionDepth - 2 * v_SideAFlangeThickness)
-                cl.d_w(2) = CDbl(v_SideBSectionDepth - 2 * v_SideBFlangeThickness)
-                cl.d_w(3) = CDbl(v_SideCSectionDepth - 2 * v_SideCFlangeThickness)
-                cl.d_w(4) = CDbl(v_SideDSectionDepth - 2 * v_SideDFlangeThickness)
-                cl.d_w(5) = CDbl(v_UnprotectedSectionDepth - 2 * v_UnprotectedFlangeThickness)
+                cl.d_w(1) = v_SideASectionDepth - 2 * v_SideAFlangeThickness
+                cl.d_w(2) = v_SideBSectionDepth - 2 * v_SideBFlangeThickness
+                cl.d_w(3) = v_SideCSectionDepth - 2 * v_SideCFlangeThickness
+                cl.d_w(4) = v_SideDSectionDepth - 2 * v_SideDFlangeThickness
+                cl.d_w(5) = v_UnprotectedSectionDepth - 2 * v_UnprotectedFlangeThickness
 
                 cl.h1(5) = v_UnprotectedBotDepth
                 cl.h2(5) = v_UnprotectedTopDepth
@@ -2121,11 +2121,11 @@ Namespace FRACOF_DLL
                 cl.Tf(3) = v_SideCFlangeThickness
                 cl.Tf(4) = v_SideDFlangeThickness
                 cl.Tf(5) = v_UnprotectedFlangeThickness
-                cl.d_w(1) = CDbl(v_SideASectionDepth - 2 * v_SideAFlangeThickness)
-                cl.d_w(2) = CDbl(v_SideBSectionDepth - 2 * v_SideBFlangeThickness)
-                cl.d_w(3) = CDbl(v_SideCSectionDepth - 2 * v_SideCFlangeThickness)
-                cl.d_w(4) = CDbl(v_SideDSectionDepth - 2 * v_SideDFlangeThickness)
-                cl.d_w(5) = CDbl(v_UnprotectedSectionDepth - 2 * v_UnprotectedFlangeThickness)
+                cl.d_w(1) = v_SideASectionDepth - 2 * v_SideAFlangeThickness
+                cl.d_w(2) = v_SideBSectionDepth - 2 * v_SideBFlangeThickness
+                cl.d_w(3) = v_SideCSectionDepth - 2 * v_SideCFlangeThickness
+                cl.d_w(4) = v_SideDSectionDepth - 2 * v_SideDFlangeThickness
+                cl.d_w(5) = v_UnprotectedSectionDepth - 2 * v_UnprotectedFlangeThickness
 
                 cl.h1(5) = v_UnprotectedBotDepth
                 cl.h2(5) = v_UnprotectedTopDepth
