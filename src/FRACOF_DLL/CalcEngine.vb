@@ -2413,7 +2413,7 @@ Public Class CalcEngine
     ''' opfac, qtd, Bfac and tlim at time 0, where each run starts, and kept for the rest of the
     ''' run. That call also overwrites time_limit.
     ''' </summary>
-    Sub ParaFire(ByRef t As Object, ByRef fire_temp As Object)
+    Sub ParaFire(ByRef t As Double, ByRef fire_temp As Double)
 
         ' fire_no      0 Standard, 1 fire bldg 2, 2 heavy_timber
 
@@ -2557,7 +2557,7 @@ Public Class CalcEngine
     ''' kW/m² give 200 x 50000 / 4.71E6 = 2.1 degrees per second. Steel is in degrees C, fire_temp
     ''' in kelvin.
     ''' </summary>
-    Sub beamtemp(ByRef dt As Object)
+    Sub beamtemp(ByRef dt As Double)
         Dim t1 As Double
         Dim t2 As Double
 
@@ -2813,7 +2813,7 @@ Public Class CalcEngine
     ''' Mlong must be nonzero, so mesh_area_long and mesh_strength must be positive. tt here is the
     ''' class field, shared with other routines.
     ''' </summary>
-    Function slab_resist_2()
+    Function slab_resist_2() As Double
 
         slab_bend_2(Mshort, Mlong)
         cgb.mu = Mshort / Mlong
@@ -2896,7 +2896,7 @@ Public Class CalcEngine
     ''' 25.5 the stress block is 3.78 mm, and with mesh_axis 40, Mlong = 96500 x 38.1 / 1E6 = 3.68
     ''' kNm/m.
     ''' </summary>
-    Sub slab_bend_2(ByRef Mshort As Object, ByRef Mlong As Object)
+    Sub slab_bend_2(ByRef Mshort As Double, ByRef Mlong As Double)
         Dim x, y, conc_depth As Double
 
         x = mesh_area_long * mesh_strength * ktheta_s(mesh_temp)
@@ -3261,11 +3261,11 @@ Public Class CalcEngine
         ' The neutral axis ybar is found by bisection
 
         Dim N1 As Integer
-        Dim AREM(20) As Object
+        Dim AREM(20) As Double
         Dim u, x, fcom_conc_ef, ycfc_oben, ycfs_oben, ycfs_unten, RUN_NUMBER, PCAY_yrefer As Double
-        Dim pca(20) As Object
+        Dim pca(20) As Double
         Dim cmom_yrefer, dn1, tyr As Double
-        Dim ydash(20) As Object
+        Dim ydash(20) As Double
         Dim dmm1, ylow As Double
 
         RUN_NUMBER = 0
@@ -3568,7 +3568,7 @@ Public Class CalcEngine
     ''' <summary>
     ''' 1 up to 300. Example: 450 gives 0.805. Also writes the class fields i and ttt.
     ''' </summary>
-    Function ktheta_s(ByRef t As Double)
+    Function ktheta_s(ByRef t As Double) As Double
         Dim k(12) As Single
         ttt = t
         k(1) = 1
