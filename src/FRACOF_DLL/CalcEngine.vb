@@ -524,12 +524,11 @@ Public Class CalcEngine
     ''' thermal step may run before this.
     ''' </summary>
     Private Sub Initialize()
-        ' eec holds the surface emissivity by material type; types 2 and 7 take the 0.7 of
-        ' cold_var_act_fac_0.
-        eec(1) = cold_var_act_fac_0
-        eec(2) = cold_var_act_fac_0
+        ' eec holds the surface emissivity by material type.
+        eec(1) = 0.7
+        eec(2) = 0.7
         eec(5) = 0.4
-        eec(7) = cold_var_act_fac_0
+        eec(7) = 0.7
         rho(1) = 7850
         mst(1) = 0
         rho(2) = 2300
@@ -2266,8 +2265,8 @@ Public Class CalcEngine
                     'Surface exposed to ambient
                     Case -1
                         ' Top surface: loses heat by radiation and by convection with a
-                        ' coefficient of 9 to surroundings at 20 degrees.
-                        h = crd * (st * eff * (7.370050801E+9 - (ts ^ 4)) - 9 * (t - 20))
+                        ' coefficient of Contop (9) to surroundings at 20 degrees.
+                        h = crd * (st * eff * ((20 + 273.0) ^ 4 - (ts ^ 4)) - Contop * (t - 20))
 
                     ' Fire side: radiation with the cell's emissivity plus convection, times a
                     ' weight. The weight is slope_fac x viewfac_side for -10, viewfac_top for -11,
@@ -2425,7 +2424,7 @@ Public Class CalcEngine
             t2 = 0.0001
 
             'Compute effective time conv. value
-            l = (opfac / Bfac) ^ 2 / 1.1890606420927469E-09
+            l = (opfac / Bfac) ^ 2 / (0.04 / 1160) ^ 2
             n = 0
 
             ' Compute t from t-hot
@@ -2441,7 +2440,7 @@ Public Class CalcEngine
                 'Make correction to compute t if near threshold
                 If (opfac > 0.04 And qtd < 75 And Bfac < 1160) Then q = 1.0 + (opfac - 0.04) / 0.04 * (qtd - 75.0) / 75 * (1160 - Bfac) / 1160 Else q = 1.0
 
-                n = (t2 / Bfac) ^ 2 / 1.1890606420927469E-09 * q
+                n = (t2 / Bfac) ^ 2 / (0.04 / 1160) ^ 2 * q
                 p = d * n
             End If
 
