@@ -3861,30 +3861,29 @@ Public Class CalcEngine
 #Region "RectFailure"
     ''' <summary>
     ''' Moments the edge beams must carry for the panel to hold Envelope_Load: the panel load less
-    ''' the mesh moments. Critical temperatures follow from them. span22 and
+    ''' the mesh moments. Critical temperatures follow from them. SpanMinusSideBeams and
     ''' L_Minus_Half_Beam_Flange are the spans less the slab widths acting with composite edge
     ''' beams.
     ''' </summary>
     Public Sub RectFailure(ByRef Envelope_Load As Double)
 
 
-        Dim span22 As Double = span1
-        Dim SpanMinusSideBeams As Double
+        Dim SpanMinusSideBeams As Double = span1
         Dim L_Minus_Half_Beam_Flange As Double
 
         If CompoFlag(2) = True And EdgeFlag(2) = False Then
-            span22 = span22 - (eff_width(2) / 2)
+            SpanMinusSideBeams = SpanMinusSideBeams - (eff_width(2) / 2)
         ElseIf CompoFlag(2) = True And EdgeFlag(2) = True Then
-            span22 = span22 - eff_width(2)
+            SpanMinusSideBeams = SpanMinusSideBeams - eff_width(2)
         ElseIf CompoFlag(2) = False Then
-            span22 = span22
+            SpanMinusSideBeams = SpanMinusSideBeams
         End If
         If CompoFlag(4) = True And EdgeFlag(4) = False Then
-            span22 = span22 - (eff_width(4) / 2)
+            SpanMinusSideBeams = SpanMinusSideBeams - (eff_width(4) / 2)
         ElseIf CompoFlag(4) = True And EdgeFlag(4) = True Then
-            span22 = span22 - eff_width(4)
+            SpanMinusSideBeams = SpanMinusSideBeams - eff_width(4)
         ElseIf CompoFlag(4) = False Then
-            span22 = span22
+            SpanMinusSideBeams = SpanMinusSideBeams
         End If
 
         If HotBeamCompoFlag = True Then
@@ -3913,10 +3912,11 @@ Public Class CalcEngine
 
         If EdgeFlag(2) = True And EdgeFlag(4) = True Then
             ' Divided by 16 when both opposite sides are edge beams, otherwise by 12. Example:
-            ' load 5, span1 9, span2 6, Mshort 10 and span22 9 give (1620 - 720) / 12 = 75 kNm.
-            Mb1_Reqd = (Envelope_Load * span1 * span2 ^ 2 - 8 * Mshort * span22) / 16
+            ' load 5, span1 9, span2 6, Mshort 10 and SpanMinusSideBeams 9 give (1620 - 720) / 12
+            ' = 75 kNm.
+            Mb1_Reqd = (Envelope_Load * span1 * span2 ^ 2 - 8 * Mshort * SpanMinusSideBeams) / 16
         ElseIf EdgeFlag(2) = False Or EdgeFlag(4) = False Then
-            Mb1_Reqd = (Envelope_Load * span1 * span2 ^ 2 - 8 * Mshort * span22) / 12
+            Mb1_Reqd = (Envelope_Load * span1 * span2 ^ 2 - 8 * Mshort * SpanMinusSideBeams) / 12
         End If
         If EdgeFlag(1) = True And EdgeFlag(3) = True Then
 
