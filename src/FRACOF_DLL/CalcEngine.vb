@@ -111,8 +111,8 @@ Public Class CalcEngine
     Public UDFD_Count As Long
     Private Temp_1 As Double
     Private Temp_2 As Double
-    Private XX_1 As Double
-    Private XX_2 As Double
+    Private Time_1 As Double
+    Private Time_2 As Double
 
 #End Region
 
@@ -1373,22 +1373,22 @@ Public Class CalcEngine
         Count = 0
         Count2 = 0
 
-        Dim slab4 As Boolean
+        Dim flat_slab As Boolean
         Dim fire_time As Boolean
         Dim Dividing_factor As Double
         Dim Load_For_Deck As Double
         Dim dt As Double
         Dim neg_local As Double
-        Dim ii As Double
+        Dim print_interval As Double
 
 
         For it As Integer = 0 To NUMBER_OF_STIMES
-            slab4 = False
-            If deck_depth = 0 Then slab4 = True
+            flat_slab = False
+            If deck_depth = 0 Then flat_slab = True
             TFIRE_setup()
             'Now set deck_depth to zero temporarily after calling TFIRE setup if it was zero
             'This is to allow for using the parameters as was previously used before TFIRE_setup is called
-            If slab4 Then deck_depth = 0
+            If flat_slab Then deck_depth = 0
             ' Geometry needs ytop and yn from TFIRE_setup, so it must follow it.
             Geometry(it)
 
@@ -1620,16 +1620,16 @@ Public Class CalcEngine
                     ' Output interval in minutes: time_limit / 10 rounded down and kept within 1
                     ' to 5, or 10 from 120 minutes. Examples: 30 gives 3, 60 gives 5 and 120 gives
                     ' 10.
-                    ii = Int((time_limit) / 10)
-                    If ii < 1 Then ii = 1
-                    If ii > 5 Then ii = 5
-                    If time_limit >= 120 Then ii = 10
+                    print_interval = Int((time_limit) / 10)
+                    If print_interval < 1 Then print_interval = 1
+                    If print_interval > 5 Then print_interval = 5
+                    If time_limit >= 120 Then print_interval = 10
                     'refine the output interval when the utilisation is close to one
                     If (uf > 0.985 And uf < 1.015) And fire_type <> "ISO" Then
-                        ii = 1
+                        print_interval = 1
                     End If
 
-                    tprint = tprint + ii
+                    tprint = tprint + print_interval
                     If tprint >= time_limit Then tprint = time_limit
 
                 End If
@@ -2179,7 +2179,7 @@ Public Class CalcEngine
         Dim i As Long
         Dim conv_coeff As Double 'convection coefficient of the fire
         Dim hint As Double
-        Dim small As Integer
+        Dim row As Integer
         Dim cs_max As Double
         Dim tinc, wloss, p As Double
 
@@ -2198,20 +2198,20 @@ Public Class CalcEngine
                 Else
                     hint = tim
                 End If
-                For small = 1 To UDFD_Count
-                    If hint < UDFD_Time_Step(small) Then
+                For row = 1 To UDFD_Count
+                    If hint < UDFD_Time_Step(row) Then
 
-                        Temp_1 = UDFD_Theta(small - 1)
-                        Temp_2 = UDFD_Theta(small)
-                        XX_1 = UDFD_Time_Step(small - 1)
-                        XX_2 = UDFD_Time_Step(small)
+                        Temp_1 = UDFD_Theta(row - 1)
+                        Temp_2 = UDFD_Theta(row)
+                        Time_1 = UDFD_Time_Step(row - 1)
+                        Time_2 = UDFD_Time_Step(row)
 
                         Exit For
                     End If
                 Next
                 conv_coeff = 35
 
-                fire_temp = 273 + Temp_1 + (hint - XX_1) / (XX_2 - XX_1) * (Temp_2 - Temp_1)
+                fire_temp = 273 + Temp_1 + (hint - Time_1) / (Time_2 - Time_1) * (Temp_2 - Temp_1)
             Case 4
                 conv_coeff = 35
                 ParaFire(tim, fire_temp)
@@ -2274,22 +2274,22 @@ Public Class CalcEngine
                     Case Is <= -9 '-11,-10,-12
 
                         'Surface exposed to the fire, weighted by the view factor of the side
-                        Dim cconstant_temp As Double
+                        Dim view_weight As Double
                         Dim materialvar As Integer
                         materialvar = typ(sss(i))
                         eff = eec(materialvar)
                         Select Case bb
                             Case -10
-                                cconstant_temp = slope_fac * viewfac_side
+                                view_weight = slope_fac * viewfac_side
                             Case -11
-                                cconstant_temp = viewfac_top
+                                view_weight = viewfac_top
                             Case -12
-                                cconstant_temp = slope_fac * viewfac_internal
+                                view_weight = slope_fac * viewfac_internal
                             Case Else
-                                cconstant_temp = 1
+                                view_weight = 1
                         End Select
                         h = crd * (st * eff * (tf4 - ts ^ 4) + conv_coeff * (fire_temp - ts))
-                        h = h * cconstant_temp
+                        h = h * view_weight
                     Case Is > 0
                         'conduction between neighbouring cells
                         con = con / tc(i)
@@ -2790,9 +2790,9 @@ Public Class CalcEngine
         ' FirstPass is set by Initialize, so this runs once per analysis, on the first output
         ' step. Every side's load ratio is then factored_hot over factored_cold.
         If FirstPass Then
-            Dim temp As Integer
-            For temp = 1 To 4
-                LoadLevel(temp) = factored_hot / factored_cold
+            Dim ib As Integer
+            For ib = 1 To 4
+                LoadLevel(ib) = factored_hot / factored_cold
             Next
             CritTemperature()
             FirstPass = False
@@ -3606,7 +3606,7 @@ Public Class CalcEngine
         Dim dth As Double
         Dim l1, bb As Double
         Dim N As Integer
-        Dim conc_fac As Double
+        Dim connector_fac As Double
         Dim ratio_k As Double
         Dim zz As Integer
         Dim uf As Double
@@ -3799,8 +3799,8 @@ Public Class CalcEngine
                 ' the steel factor and capped at 1. That ratio times the smaller of the steel and
                 ' concrete plastic forces is the concrete compression limit passed to mhot_GB.
                 l1 = Max(20, 0.8 * Theta_a(zz))
-                conc_fac = ktheta_v(l1)
-                bb = Min(1.0, bb * conc_fac * gammaM_shear_cold / (ktheta_a(Theta_a(zz)) * gammaM_steel_cold))
+                connector_fac = ktheta_v(l1)
+                bb = Min(1.0, bb * connector_fac * gammaM_shear_cold / (ktheta_a(Theta_a(zz)) * gammaM_steel_cold))
 
                 l1 = bb * Min(SumMb1, SumMb)
 
