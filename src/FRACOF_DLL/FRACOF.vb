@@ -1310,7 +1310,7 @@ Namespace FRACOF_DLL
             ' Rows are appended from index 1 on, so a new file overwrites the curve from an
             ' earlier file rather than extending it.
             cl.UDFD_Count = 0
-            Dim E1 As String = ""
+            Dim ErrorMessage As String = ""
             ' The count is 1-based and includes blank lines, so the numbers put into the error
             ' messages match the line numbers of the file.
             Dim LineCount As Int64 = 0
@@ -1327,9 +1327,9 @@ Namespace FRACOF_DLL
                     If RetVal = 1 Then
                         'BLANK LINE
                     ElseIf RetVal = 2 Then
-                        E1 = EXC_MESSAGE1 & LineCount  'NOT 2 NUMBERS
+                        ErrorMessage = EXC_MESSAGE1 & LineCount  'NOT 2 NUMBERS
                     ElseIf UDFTempTimeStep < 0 Or UDFTempTheta < 0 Then
-                        E1 = EXC_MESSAGE2 'BOTH NUMBER SHOULD BE +VE
+                        ErrorMessage = EXC_MESSAGE2 'BOTH NUMBER SHOULD BE +VE
                     Else
                         'Everything fine!
 
@@ -1347,7 +1347,7 @@ Namespace FRACOF_DLL
                         ' seeded origin, so it may itself be at time 0.
                         If cl.UDFD_Count > 1 Then
                             If cl.UDFD_Time_Step(cl.UDFD_Count) <= cl.UDFD_Time_Step(cl.UDFD_Count - 1) Then
-                                E1 = EXC_MESSAGE3 & (LineCount - 1).ToString & "," & LineCount.ToString
+                                ErrorMessage = EXC_MESSAGE3 & (LineCount - 1).ToString & "," & LineCount.ToString
                             End If
                         Else
                             ' The origin row (time 0, temperature 0) is written once, when the
@@ -1359,12 +1359,12 @@ Namespace FRACOF_DLL
                     ' Any bad line aborts the whole read. The count is reset and both arrays are
                     ' erased, so no partial curve is left in the engine, and then the message is
                     ' raised. The first error found is the one reported.
-                    If E1 <> "" Then
+                    If ErrorMessage <> "" Then
                         cl.UDFD_Count = 0
                         Erase cl.UDFD_Time_Step
                         Erase cl.UDFD_Theta
                         stream.Close()
-                        Throw New System.Exception(E1)
+                        Throw New System.Exception(ErrorMessage)
                     End If
 
                 Loop While line IsNot Nothing
