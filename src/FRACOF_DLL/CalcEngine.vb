@@ -1265,7 +1265,7 @@ Public Class CalcEngine
         fire_type = "Parametric"
         tlim = tlim / 60
         ' Calculate Opening Factor m(1/2).
-        Dim A_tot, A_WALLS_AND_CEILING, A_FLOOR As Double
+        Dim A_TOT, A_WALLS_AND_CEILING, A_FLOOR As Double
         A_WALLS_AND_CEILING = 2.0 * (Lc + Bc) * Hc
         A_FLOOR = Lc * Bc
         A_TOT = 2.0 * Lc * Bc + A_WALLS_AND_CEILING
@@ -1293,7 +1293,6 @@ Public Class CalcEngine
         Dim BRESLAB_output_width As Double
         Dim t_cb_0 As Double = 1000000.0 'time from which the web post contribution is lost
 
-        Dim deck_shape_name As String
         ' Cell indices for the slab top and bottom temperatures. Cells are numbered row by row
         ' from the bottom, k = (row - 1) x xn + column. On the trapezoidal grid (13 x 15), 183 to
         ' 195 is the top row and 14 is the first cell of row 2. On the re-entrant grid (8 x 15),
@@ -1301,14 +1300,12 @@ Public Class CalcEngine
         Dim ntr_tr, ntr_lr, ntr_lw, ntr_ue As Double
         If deck_depth > 0 Then
             If deck_type = DECK_TYPE_ENUM.Trapezoidal Then
-                deck_shape_name = "Trapezoidal"
                 ntr_tr = 183
                 ntr_lr = 195
 
                 ntr_lw = 1
                 ntr_ue = 14
             Else
-                deck_shape_name = "Re-entrant"
                 ntr_tr = 113
                 ntr_lr = 120
 
@@ -1356,8 +1353,6 @@ Public Class CalcEngine
 
         ColdCapacity()
 
-        Dim DD As Integer = 43
-
         rw5 = 0.0 ' not used
         'a test to determine the number of loops required for the BRE analysis
         Dim NUMBER_OF_STIMES As Integer
@@ -1374,11 +1369,7 @@ Public Class CalcEngine
         Count2 = 0
 
         Dim flat_slab As Boolean
-        Dim fire_time As Boolean
-        Dim Dividing_factor As Double
-        Dim Load_For_Deck As Double
         Dim dt As Double
-        Dim neg_local As Double
         Dim print_interval As Double
 
 
@@ -1393,7 +1384,6 @@ Public Class CalcEngine
             Geometry(it)
 
 
-            Load_For_Deck = 0
             ufmax = 0
 
             dt = 150 / 60
@@ -1407,8 +1397,6 @@ Public Class CalcEngine
             upw_temp = 20
             low_temp = 20
             lofl_temp = 20
-            neg_local = 0
-            Dividing_factor = 1
 
 
             ' Cellular beam pre-run: heats the beam until both the bottom flange and the lower web
@@ -1430,7 +1418,6 @@ Public Class CalcEngine
                     If tim / 60 > time_theta_max Then dt = 0.6
                     tim = tim + dt
                 Loop
-                Load_For_Deck = 0
                 ufmax = 0
 
                 dt = 150 / 60
@@ -1444,8 +1431,6 @@ Public Class CalcEngine
                 upw_temp = 20
                 low_temp = 20
                 lofl_temp = 20
-                neg_local = 0
-                Dividing_factor = 1
                 Counter = 0
                 TFIRE_setup()
 
@@ -1457,7 +1442,6 @@ Public Class CalcEngine
                 TF_main(tim, dt, neg)
                 beamtemp(dt)
 
-                fire_time = Abs(tim / 60 - Int(tim / 60)) <= 0.001
                 ' Output times are in minutes while tim is in seconds. tprint is the next output
                 ' time and starts at 0, so the first step is always reported.
                 If tim / 60 >= tprint Then
@@ -1513,7 +1497,6 @@ Public Class CalcEngine
                     uf = factored_hot / total_plate_capacity
                     If uf > ufmax Then
                         ufmax = uf
-                        Load_For_Deck = DD
                     End If
 
                     ' Panel load in kN when factored_hot is in kN/m² and the spans in m.
@@ -1612,7 +1595,6 @@ Public Class CalcEngine
                         fire_temps2(Count2) = fire_temp - 273
                     End If
 
-                    DD = DD + 1
                     ' tprint is capped at time_limit below, so this equality ends the run after
                     ' the output at time_limit.
                     If tprint = time_limit Then Exit Do
@@ -1699,9 +1681,6 @@ Public Class CalcEngine
     ''' top. Must run after Initialize and before Geometry.
     ''' </summary>
     Sub TFIRE_setup()
-        Dim emv As Double
-        Dim top_view, side_view As Double
-
         ' Setup fire
         opp(1) = 3
         opp(2) = 4
@@ -1709,9 +1688,6 @@ Public Class CalcEngine
         opp(4) = 2
         st = 0.0000000567 ' Stefan-Boltzmann constant
         Lh = 2.755555E+6
-        emv = 0.0
-        top_view = 1
-        side_view = 1
 
         ' These override the moisture set in Initialize, since this always runs later.
         rho(1) = 7850
@@ -2180,7 +2156,6 @@ Public Class CalcEngine
         Dim conv_coeff As Double 'convection coefficient of the fire
         Dim hint As Double
         Dim row As Integer
-        Dim cs_max As Double
         Dim tinc, wloss, p As Double
 
         'Selects which fire to use, calculates fire temperature
@@ -2330,8 +2305,6 @@ Public Class CalcEngine
 509:    Next i
 
         neg = 0
-
-        cs_max = 1.0E+27
 
         ' Calculate new temperatures
         For i = 1 To ncells
@@ -2816,9 +2789,6 @@ Public Class CalcEngine
 
         slab_bend_2(Mshort, Mlong)
         cgb.mu = Mshort / Mlong
-        Dim npoly1 As Double
-
-        npoly1 = cgb.mu
 
         cgb.alpha_1 = 2 * cgb.g1 / (3 + cgb.g1)
         cgb.alpha_2 = 2 * cgb.g2 / (3 + cgb.g2)
@@ -2834,9 +2804,8 @@ Public Class CalcEngine
         ' Mlong.
         tt = Sqrt(3.0 + 1.0 / cgb.a_prime ^ 2) - 1 / cgb.a_prime
         aaa = tt ^ 2
-        Dim c, d As Double
+        Dim c As Double
         c = cgb.L2 / 2.0 * tt
-        d = cgb.L1 - 2.0 * c
         'calculate dimensionless parameter
         cgb.N = c / cgb.L1
 
