@@ -1309,8 +1309,6 @@ Public Class CalcEngine
                 ntr_tr = 113
                 ntr_lr = 120
 
-                ntr_lw = 2
-                ntr_ue = 10
                 ntr_lw = 1
                 ntr_ue = 9
             End If
@@ -1447,7 +1445,6 @@ Public Class CalcEngine
                 If tim / 60 >= tprint Then
                     ' If it's time to process the results:
                     ttt = tim / 60
-                    slabbot_temp = (temp(ntr_lw) + temp(ntr_ue)) / 2.0
                     ' Top temperature is the mean of the two end cells of the top row.
                     slabtop_temp = (temp(ntr_tr) + temp(ntr_lr)) / 2.0
                     ' y(1) and y(2) are in metres here, so 0.01 is 10 mm.
@@ -1470,20 +1467,12 @@ Public Class CalcEngine
                         If yy(i) = ytop(layer) Then
                             temp1 = temp(i)
                             temp2 = temp(i + 1)
-                            If deck_depth = 0 Then
-                                temp3 = Max(temp1, temp2)
-                            Else
-                                temp3 = Max(temp1, temp2)
-                            End If
+                            temp3 = Max(temp1, temp2)
                         End If
                         If yy(i) = ytop(layer + 1) Then
                             temp4 = temp(i)
                             temp5 = temp(i + 1)
-                            If deck_depth = 0 Then
-                                temp6 = Max(temp4, temp5)
-                            Else
-                                temp6 = Max(temp4, temp5)
-                            End If
+                            temp6 = Max(temp4, temp5)
                         End If
                     Next
                     ' Linear interpolation between the rows on either side of the mesh.
