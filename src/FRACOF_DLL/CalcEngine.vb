@@ -536,7 +536,7 @@ Public Class CalcEngine
         rho(7) = 1850
         mst(7) = 10
         ' TF_main divides heat by Lh to get the mass of cell water evaporated.
-        Lh = 2.755555E+6  ' HEAT OF PYROLYSIS OF WOOD
+        Lh = 2.755555E+6  ' heat that evaporates the cell water (J/kg)
         Select Case conctype
             Case CONCRETE_TYPE_ENUM.LW
                 talpha = 8.0E-06
@@ -2310,7 +2310,7 @@ Public Class CalcEngine
                     ' concrete, rises from 900 below 100 to 1100 at 400. Type 7, for lightweight,
                     ' stays at 840.
                     Select Case typ(sss(i))
-                        Case 1, 5 'timber
+                        Case 1, 5 'steel
                             If t < 600 Then
                                 CS = 425 + 0.773 * t - 0.00169 * t * t + 2.22E-06 * t * t * t
                             Else
@@ -2325,7 +2325,7 @@ Public Class CalcEngine
                                 End If
                             End If
                             If CS > 5000 Then CS = 5000
-                        Case 2 'steel
+                        Case 2 'normal-weight concrete
                             If t < 100 Then
                                 CS = 900
                             Else
@@ -2340,7 +2340,7 @@ Public Class CalcEngine
                                 End If
                             End If
 
-                        Case 7 'concrete_slab
+                        Case 7 'lightweight concrete
                             CS = 840
                     End Select
 
@@ -2473,13 +2473,13 @@ Public Class CalcEngine
 
         Select Case m
             Case 1, 5
-                'timber and glulam respectively
+                'steel
 
                 lam = 54.0 - 0.033 * a
                 If lam < 27.3 Then lam = 27.3
 
             Case 2, 8
-                'steel or reinforcement
+                'normal-weight concrete
 
                 If conclambda = 1 Then
                     lam = 2.0 - 0.2451 * (t / 100.0) + 0.0107 * (t / 100.0) ^ 2
@@ -2497,7 +2497,7 @@ Public Class CalcEngine
 
             ' Falls from 1.0 at 20 degrees to its floor of 0.5 at 820.
             Case 7
-                'concrete
+                'lightweight concrete
                 lam = 1.0F - a / 1600.0F
                 If lam < 0.5 Then lam = 0.5
 
